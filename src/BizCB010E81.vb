@@ -1,4 +1,3 @@
-Imports System.Data.Common
 Imports VelteVik.Framework.Data
 Imports VelteVik.Framework
 Imports System.Data

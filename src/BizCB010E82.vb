@@ -1,6 +1,5 @@
 Imports System
 Imports System.Data
-Imports System.Data.Common
 Imports VelteVik.Dev.Base
 Imports VelteVik.Framework.Data
 Imports VelteVik.Framework
