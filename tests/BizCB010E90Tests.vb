@@ -1,21 +1,15 @@
 Public Class BizCB010E90Tests
 
-    Private Shared Function Load(userId As String) As DataSet
-        Dim ds As New DataSet()
-        Call New BizCB010E90().DataRetrieve(ds, Parms("P_USER_ID", userId))
-        Return ds
-    End Function
-
     <Fact>
     Public Sub SavedRowsLoadBackAndChangesAndDeletesReachTheTable()
         Clear("TA_CB900")
-        Dim ds As DataSet = Load("U90")
+        Dim ds As DataSet = Retrieve(New BizCB010E90(), "P_USER_ID", "U90")
         AddRow(ds.Tables("TA_CB900"), "USER_ID", "U90", "IO_DATE", "20260101", "PERMISSION_DATE_FR", "20260101", "PERMISSION_DATE_TO", "20260131")
         AddRow(ds.Tables("TA_CB900"), "USER_ID", "U90", "IO_DATE", "20260201", "PERMISSION_DATE_FR", "20260201", "PERMISSION_DATE_TO", "20260228")
         AddRow(ds.Tables("TA_CB900"), "USER_ID", "OTHER", "IO_DATE", "20260101")
         Assert.Equal(3, New BizCB010E90().DataUpdate(ds))
 
-        ds = Load("U90")
+        ds = Retrieve(New BizCB010E90(), "P_USER_ID", "U90")
         Dim rows As DataRowCollection = ds.Tables("TA_CB900").Rows
         Assert.Equal(2, rows.Count)
         Assert.Equal("20260131", CStr(rows(0)("PERMISSION_DATE_TO")))

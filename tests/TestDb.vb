@@ -1,3 +1,4 @@
+Imports VelteVik.Dev.Base
 Imports VelteVik.Framework.Data
 
 ' The tests share one database, so they run one at a time.
@@ -18,6 +19,13 @@ Friend Module TestDb
 
     Public Function Scalar(sql As String, ParamArray nameValues As Object()) As Object
         Return New DBAgent().GetValue(sql, Parms(nameValues))
+    End Function
+
+    ''' <summary>What the screen shows: a new DataSet filled by biz with the parameters name, value, ...</summary>
+    Public Function Retrieve(biz As BusinessBase, ParamArray nameValues As Object()) As DataSet
+        Dim ds As New DataSet()
+        biz.DataRetrieve(ds, Parms(nameValues))
+        Return ds
     End Function
 
     ''' <summary>A parameter collection from name, value, name, value, ...</summary>
