@@ -17,6 +17,7 @@ DROP DATABASE IF EXISTS CBBZ;
 CREATE DATABASE CBBZ CHARACTER SET utf8mb4;
 CREATE USER IF NOT EXISTS 'cbbz'@'localhost' IDENTIFIED BY 'cbbz';
 GRANT ALL ON CBBZ.* TO 'cbbz'@'localhost';
+GRANT ALL ON PA_CB010E40.* TO 'cbbz'@'localhost';
 SQL
-$sudo mariadb CBBZ < schema.sql
+$sudo mariadb --default-character-set=utf8mb4 CBBZ < schema.sql
 echo "MariaDB is ready: database CBBZ, user cbbz"

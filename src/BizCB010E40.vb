@@ -164,10 +164,9 @@ Public Class BizCB010E40
                     ' Rows with any other GB_TYPE are saved without a procedure call.
                     If row("GB_TYPE") = "1" Then
 
-                        ' An added row is approved only when the current last sign date is set
-                        ' and the original is empty. Every other added row goes to the
-                        ' unapproval call.
-                        If Func.NVL(row("DOC_LAST_SIGN_DATE").ToString(), "NO") <> "NO" AndAlso Func.NVL(row("DOC_LAST_SIGN_DATE", DataRowVersion.Original).ToString(), "NO") = "NO" Then
+                        ' An added row, which has no original, is approved when its last sign
+                        ' date is set. Every other added row goes to the unapproval call.
+                        If Func.NVL(row("DOC_LAST_SIGN_DATE").ToString(), "NO") <> "NO" Then
 
                             '승인로직 추가
                             Dim oParam0 As DBParameterCollection = New DBParameterCollection
