@@ -174,33 +174,25 @@ Namespace VelteVik.Framework.Data
             _transaction = connection.BeginTransaction()
             Try
                 beforeUpdate(New BeforeUpdateEventArgs(table.TableName, added, modified))
-                For Each state As DataViewRowState In {DataViewRowState.Deleted, DataViewRowState.ModifiedCurrent, DataViewRowState.Added}
-                    For Each row As DataRow In table.Select("", "", state)
+                For Each statement As (State As DataViewRowState, Sql As String, Type As StatementType) In {
+                        (DataViewRowState.Deleted, "DELETE FROM " & sourceTableName & " WHERE " & keyCondition, StatementType.Delete),
+                        (DataViewRowState.ModifiedCurrent, "UPDATE " & sourceTableName & " SET " & String.Join(", ", columns.Select(Function(c) c & " = :" & c)) & " WHERE " & keyCondition, StatementType.Update),
+                        (DataViewRowState.Added, "INSERT INTO " & sourceTableName & " (" & String.Join(", ", columns) & ") VALUES (:" & String.Join(", :", columns) & ")", StatementType.Insert)}
+                    For Each row As DataRow In table.Select("", "", statement.State)
                         Dim parms As New DBParameterCollection()
-                        Dim sql As String, statementType As StatementType
-                        If state = DataViewRowState.Added Then
-                            sql = "INSERT INTO " & sourceTableName & " (" & String.Join(", ", columns) & ") VALUES (:" & String.Join(", :", columns) & ")"
-                            statementType = StatementType.Insert
-                        Else
+                        If statement.State <> DataViewRowState.Added Then
                             For Each key As String In keys
                                 parms.Add("KEY_" & key, row(key, DataRowVersion.Original))
                             Next
-                            If state = DataViewRowState.Deleted Then
-                                sql = "DELETE FROM " & sourceTableName & " WHERE " & keyCondition
-                                statementType = StatementType.Delete
-                            Else
-                                sql = "UPDATE " & sourceTableName & " SET " & String.Join(", ", columns.Select(Function(c) c & " = :" & c)) & " WHERE " & keyCondition
-                                statementType = StatementType.Update
-                            End If
                         End If
-                        If state <> DataViewRowState.Deleted Then
+                        If statement.State <> DataViewRowState.Deleted Then
                             For Each column As String In columns
                                 parms.Add(column, row(column))
                             Next
                         End If
-                        count += Run(sql, parms, CommandType.Text,
+                        count += Run(statement.Sql, parms, CommandType.Text,
                             Function(command)
-                                rowUpdating?.Invoke(New RowUpdatingEventArgs(row, command, statementType, New DataTableMapping(sourceTableName, table.TableName)))
+                                rowUpdating?.Invoke(New RowUpdatingEventArgs(row, command, statement.Type, New DataTableMapping(sourceTableName, table.TableName)))
                                 Return command.ExecuteNonQuery()
                             End Function)
                     Next
@@ -217,12 +209,13 @@ Namespace VelteVik.Framework.Data
 
         ''' <summary>Runs work on a command for sql; outside a transaction its connection is closed afterwards.</summary>
         Private Function Run(Of T)(sql As String, parms As DBParameterCollection, commandType As CommandType, work As System.Func(Of MySqlCommand, T)) As T
+            parms = If(parms, New DBParameterCollection())
             Dim connection As MySqlConnection = If(_transaction?.Connection, New MySqlConnection(ConnectionString))
             Try
                 If connection.State <> ConnectionState.Open Then connection.Open()
                 Using command As New MySqlCommand(If(commandType = CommandType.Text, Regex.Replace(sql, "(?<![:\w]):(\w+)", "@$1"), sql), connection, _transaction)
                     command.CommandType = commandType
-                    For Each parm As DBParameter In If(parms, New DBParameterCollection())
+                    For Each parm As DBParameter In parms
                         Dim parameter As New MySqlParameter("@" & parm.Name, If(parm.Value, DBNull.Value))
                         Dim outParameter As DataOutParameter = TryCast(parm, DataOutParameter)
                         If outParameter IsNot Nothing Then
@@ -233,7 +226,7 @@ Namespace VelteVik.Framework.Data
                         command.Parameters.Add(parameter)
                     Next
                     Dim result As T = work(command)
-                    For Each outParameter As DataOutParameter In If(parms, New DBParameterCollection()).OfType(Of DataOutParameter)()
+                    For Each outParameter As DataOutParameter In parms.OfType(Of DataOutParameter)()
                         outParameter.Value = command.Parameters("@" & outParameter.Name).Value
                     Next
                     Return result
