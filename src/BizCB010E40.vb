@@ -58,7 +58,7 @@ Public Class BizCB010E40
 
     ''' <summary>
     ''' Each procedure call is committed on its own. A nonzero P_ERROR_CODE rolls back and
-    ''' returns, so later rows are skipped and rows already committed stay committed.
+    ''' throws P_ERROR_TEXT, so later rows are skipped and rows already committed stay committed.
     ''' </summary>
     Private Sub Biz_AfterUpdate(ByVal source As Object, ByVal e As AfterUpdateEventArgs) Handles MyBase.AfterUpdate
         Dim errcode As Integer = 0
@@ -80,8 +80,7 @@ Public Class BizCB010E40
                         ' row carries one.
                         If Func.NVL(row("DOC_LAST_SIGN_DATE").ToString(), "NO") <> "NO" Then
 
-                            ' Any exception from the approval call is caught here, and the
-                            ' loop goes on to the next row.
+                            ' Any exception from the approval call is passed on to the caller.
                             Try
                                 ' Approval runs only when the last sign date differs from its
                                 ' original value, so re-saving an unchanged signed row does
@@ -111,17 +110,17 @@ Public Class BizCB010E40
                                     errtext = Func.NVL(oParam0("P_ERROR_TEXT").Value, "")
 
                                     ' A nonzero code means the procedure failed, so this row's
-                                    ' work is undone and the rest of the save stops here.
+                                    ' work is undone and the save stops here with its error text.
                                     If errcode <> 0 Then
                                         MyBase.dbAgent.Rollback()
-                                        Return
+                                        Throw New Exception(errtext)
                                     End If
 
                                     'SQL Query 실행 후 커밋
                                     MyBase.dbAgent.Commit()
                                 End If
                             Catch ex As Exception
-
+                                Throw
                             End Try
 
                         Else                                            '승인35 취소 로직 추가
@@ -150,7 +149,7 @@ Public Class BizCB010E40
 
                             If errcode <> 0 Then
                                 MyBase.dbAgent.Rollback()
-                                Return
+                                Throw New Exception(errtext)
                             End If
 
                             'SQL Query 실행 후 커밋
@@ -191,7 +190,7 @@ Public Class BizCB010E40
 
                             If errcode <> 0 Then
                                 MyBase.dbAgent.Rollback()
-                                Return
+                                Throw New Exception(errtext)
                             End If
 
                             'SQL Query 실행 후 커밋
@@ -219,7 +218,7 @@ Public Class BizCB010E40
 
                             If errcode <> 0 Then
                                 MyBase.dbAgent.Rollback()
-                                Return
+                                Throw New Exception(errtext)
                             End If
                             'SQL Query 실행 후 커밋
                             MyBase.dbAgent.Commit()

@@ -76,11 +76,18 @@ Public Class BizCB010E40Tests
     End Sub
 
     <Fact>
-    Public Sub ANonzeroProcedureCodeRollsTheSaveBack()
+    Public Sub ANonzeroProcedureCodeFailsTheSaveWithItsTextAndRollsItBack()
         Dim ds As DataSet = NewDocs()
         Doc(ds, "P1", "1", DBNull.Value, "20260120")
-        Call New BizCB010E40().DataUpdate(ds)
+        Assert.Equal("마감일자의 결재 문서가 없습니다.", Assert.ThrowsAny(Of Exception)(Sub() Call New BizCB010E40().DataUpdate(ds)).Message)
         Assert.Equal(0, CInt(Scalar("SELECT COUNT(*) FROM TA_CB950")))
+
+        ' Signing a stored row without a due date: its approval fails inside the modified-rows Try.
+        Execute("INSERT INTO TA_CB950 (PART_DIV, PART_NO, BRAND, DOC_NUM, GB_TYPE) VALUES ('A', 'P1', 'B1', 'D1', '1')")
+        ds = Load("0")
+        Row(ds, "P1")("DOC_LAST_SIGN_DATE") = "20260120"
+        Assert.ThrowsAny(Of Exception)(Sub() Call New BizCB010E40().DataUpdate(ds))
+        Assert.Empty(Load("2").Tables("TA_CB950").Rows)
     End Sub
 
     <Fact>
