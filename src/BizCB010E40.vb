@@ -25,8 +25,6 @@ Public Class BizCB010E40
 
         Dim sSelectQuery As String = My.Resources.CB010E40_Master
 
-        Dim sTableName As String = _DefaultTableName
-
         ' "2" keeps only signed rows and "1" keeps only unsigned rows. Any other value adds no
         ' filter. The text is appended with AND, so the resource query must end in a condition
         ' it can extend.
@@ -40,7 +38,7 @@ Public Class BizCB010E40
         ' P_PROC_RESULT only selects the filter above, so it is removed before the parameters
         ' are passed with the query.
         dbparms.Remove("P_PROC_RESULT")
-        Return MyBase.dbAgent.FillDataSet(sSelectQuery, dbparms, ds, sTableName)
+        Return MyBase.dbAgent.FillDataSet(sSelectQuery, dbparms, ds, _DefaultTableName)
 
     End Function
 
@@ -72,8 +70,7 @@ Public Class BizCB010E40
                 '승인로직 추가
                 Dim sSql As String = My.Resources.CB010E40_UPDATEAP111
 
-                Dim aUpdRows As DataRow() = e.ModifiedRows
-                For Each row As DataRow In aUpdRows
+                For Each row As DataRow In e.ModifiedRows
 
                     If row("GB_TYPE") = "1" Then
                         ' "NO" stands for an empty last sign date. Any other value means the
@@ -158,8 +155,7 @@ Public Class BizCB010E40
                     End If
                 Next
 
-                Dim aAddRows As DataRow() = e.AddedRows
-                For Each row As DataRow In aAddRows
+                For Each row As DataRow In e.AddedRows
                     ' Rows with any other GB_TYPE are saved without a procedure call.
                     If row("GB_TYPE") = "1" Then
 

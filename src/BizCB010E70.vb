@@ -18,9 +18,8 @@ Public Class BizCB010E70
     Public Overrides Function DataRetrieve(ByVal ds As System.Data.DataSet, ByVal dbparms As VelteVik.Framework.Data.DBParameterCollection) As Integer
 
         Dim sSelectQuery As String = My.Resources.CB010E70_Select
-        Dim sTableName As String = _DefaultTableName
 
-        Return MyBase.dbAgent.FillDataSet(sSelectQuery, dbparms, ds, sTableName)
+        Return MyBase.dbAgent.FillDataSet(sSelectQuery, dbparms, ds, _DefaultTableName)
     End Function
 
     Protected Overrides Sub InitDataUpdate(ByRef dataTableName As String, ByRef sourceTableName As String, ByRef sourceColumns As String)

@@ -23,9 +23,8 @@ Public Class BizCB010E80
     Public Overrides Function DataRetrieve(ByVal ds As System.Data.DataSet, ByVal dbparms As VelteVik.Framework.Data.DBParameterCollection) As Integer
 
         Dim sSelectQuery As String = My.Resources.CB010E80_Select
-        Dim sTableName As String = _DefaultTableName
 
-        Return MyBase.dbAgent.FillDataSet(sSelectQuery, dbparms, ds, sTableName)
+        Return MyBase.dbAgent.FillDataSet(sSelectQuery, dbparms, ds, _DefaultTableName)
 
     End Function
 

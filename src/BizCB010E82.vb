@@ -34,10 +34,9 @@ Public Class BizCB010E82
     Public Overrides Function DataRetrieve(ByVal ds As DataSet, ByVal dbparms As DBParameterCollection) As Integer
         '-- SQL문을 조회한다
         Dim sqlQuery As String = My.Resources.CB010E82_Select
-        Dim dataTable As String = _DefaultTableName
 
         '-- Query를 실행하고 그 결과를 DataSet에 Filling한다
-        Return Me.dbAgent.FillDataSet(sqlQuery, dbparms, ds, dataTable)
+        Return Me.dbAgent.FillDataSet(sqlQuery, dbparms, ds, _DefaultTableName)
     End Function
 
     '-- <summary>

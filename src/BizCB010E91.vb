@@ -66,8 +66,7 @@ Public Class BizCB010E91
     Private Sub BizCB010E91_BeforeUpdate(source As Object, e As BeforeUpdateEventArgs) Handles MyBase.BeforeUpdate
         ' Upper-casing makes the match case-insensitive, so Case labels must be written in
         ' upper case.
-        Dim tableName As String = e.DataTableName.ToUpper()
-        Select Case tableName
+        Select Case e.DataTableName.ToUpper()
             Case "테이블명"
                 '-- 추가Row (Validation체크 및 마스터 추가내역 제어)
                 If e.AddedRows.Length > 0 Then
