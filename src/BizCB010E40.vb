@@ -68,8 +68,6 @@ Public Class BizCB010E40
             Case "TA_CB950"
 
                 '승인로직 추가
-                Dim sSql As String = My.Resources.CB010E40_UPDATEAP111
-
                 For Each row As DataRow In e.ModifiedRows
 
                     If row("GB_TYPE") = "1" Then
@@ -120,7 +118,7 @@ Public Class BizCB010E40
                                 Throw
                             End Try
 
-                        Else                                            '승인35 취소 로직 추가
+                        Else                                            '승인 취소 로직 추가
                             ' A modified row whose last sign date is empty is unapproved on
                             ' every save, whether or not the date changed.
                             Dim oParam0 As DBParameterCollection = New DBParameterCollection
